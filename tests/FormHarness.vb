@@ -1,0 +1,118 @@
+Imports System.Reflection
+Imports System.Runtime.ExceptionServices
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs a test on a UI thread of its own, against the default Form1 instance that the program
+''' shows (My.Forms.Form1), in a new folder that is the current directory, where the run's CSV
+''' file and the instrument stand-ins' transcripts and replies are.
+''' </summary>
+Friend Module FormHarness
+    Friend Sub OnForm(test As Action(Of Form1, String))
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "gpibtest-" + Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Environment.CurrentDirectory = folder
+        Environment.SetEnvironmentVariable("INSTRUMENT_STUB_DIR", Nothing)
+        Dim failure As Exception = Nothing
+        Dim ui As New Thread(Sub()
+                                 Dim form As Form1 = GPIB_Test2.My.MyProject.Forms.Form1
+                                 Try
+                                     form.Show()
+                                     Application.DoEvents()
+                                     test(form, folder)
+                                 Catch ex As Exception
+                                     failure = ex
+                                 Finally
+                                     form.Close()
+                                 End Try
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    ''' <summary>Pumps the UI thread's messages until the condition holds; False after the timeout.</summary>
+    Friend Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 20) As Boolean
+        Dim deadline As Date = Date.Now.AddSeconds(seconds)
+        While Not condition()
+            If Date.Now > deadline Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Presses the default button of the next modal windows that open (message boxes, file
+    ''' dialogs), as a user would, on whichever thread shows them.
+    ''' </summary>
+    Friend Function AcceptDialogs(count As Integer) As Thread
+        Dim answerer As New Thread(Sub()
+                                       Dim answered As New HashSet(Of Form)
+                                       Dim deadline As Date = Date.Now.AddSeconds(30)
+                                       While answered.Count < count And Date.Now < deadline
+                                           Thread.Sleep(100)
+                                           Try
+                                               For Each dialog As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                                   If dialog.Modal And dialog.AcceptButton IsNot Nothing And Not answered.Contains(dialog) Then
+                                                       answered.Add(dialog)
+                                                       dialog.BeginInvoke(New Action(AddressOf dialog.AcceptButton.PerformClick))
+                                                   End If
+                                               Next
+                                           Catch ex As InvalidOperationException
+                                           End Try
+                                       End While
+                                   End Sub)
+        answerer.IsBackground = True
+        answerer.Start()
+        Return answerer
+    End Function
+
+    ''' <summary>Opens a .cpm file through the Edit tab's Open button and its file dialog.</summary>
+    Friend Sub EditOpen(form As Form1, file As String)
+        form.TabControl1.SelectedTab = form.TabPage2
+        form.OpenFileDialog1.FileName = file
+        AcceptDialogs(1)
+        form.btnEditOpen.PerformClick()
+    End Sub
+
+    ''' <summary>Loads a .cpm file through the Run tab's Browse button and runs it with the RunDialog's OK.</summary>
+    Friend Sub RunProcedure(form As Form1, file As String)
+        form.TabControl1.SelectedTab = form.TabPage1
+        form.OpenFileDialog1.FileName = file
+        AcceptDialogs(1)
+        form.btnRunBrowseCal.PerformClick()
+        form.btnRun.PerformClick()
+        GPIB_Test2.My.MyProject.Forms.RunDialog.btnOK.PerformClick()
+    End Sub
+
+    Friend Function LogHas(form As Form1, text As String) As Boolean
+        Return form.lstLog.Items.Cast(Of Object).Any(Function(line) line.ToString().Contains(text))
+    End Function
+
+    ''' <summary>Writes a procedure file from its lines, in the layout that Save writes.</summary>
+    Friend Function WriteCpm(folder As String, name As String, ParamArray lines As String()) As String
+        Dim file As String = Path.Combine(folder, name)
+        IO.File.WriteAllLines(file, lines)
+        Return file
+    End Function
+
+    ''' <summary>The lines that the program sent to one stand-in device, such as "GPIB0-4".</summary>
+    Friend Function Sent(folder As String, device As String) As String()
+        Dim file As String = Path.Combine(folder, device + ".log")
+        Return If(IO.File.Exists(file), IO.File.ReadAllLines(file), New String() {})
+    End Function
+
+    ''' <summary>The rows of the run's CSV file, split at the commas.</summary>
+    Friend Function CsvRows(folder As String) As String()()
+        Return Directory.GetFiles(folder, "*.csv").SelectMany(AddressOf IO.File.ReadAllLines).Select(Function(row) row.Split(","c)).ToArray()
+    End Function
+
+    ''' <summary>Calls one of Form1's private methods, for the rules that the jobs rest on.</summary>
+    Friend Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+End Module
