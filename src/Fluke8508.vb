@@ -29,6 +29,8 @@ Public Class Fluke8508
             Dim unit As String = sf.primaryUnit
             Dim val As Decimal = sf.primaryVal
             Dim secondaryUnit As String = sf.secondaryUnit
+            ' The "Normal Ohms" marker is dropped from what is sent; the function itself keeps it.
+            Dim altCommand As String = sf.altCommand
             ' When the primary unit is Hz, the amplitude is in the secondary unit and value.
             ' Moving "Hz" to secondaryUnit makes the function AC below.
             If unit.Contains("Hz") Then
@@ -74,9 +76,9 @@ Public Class Fluke8508
                         outMsg = "OHMS "
                         Dim index As Integer = sf.altCommand.IndexOf("NormalOhms")
                         If index > 0 Then
-                            sf.altCommand.Remove(index - 1, 10)
+                            altCommand = sf.altCommand.Remove(index - 1, 11)
                         Else
-                            sf.altCommand.Remove(index, 9)
+                            altCommand = sf.altCommand.Remove(index, 10)
                         End If
 
 
@@ -86,7 +88,7 @@ Public Class Fluke8508
             End Select
 
             outMsg &= (multiplier * val).ToString()
-            outMsg &= sf.altCommand
+            outMsg &= altCommand
         End If
 
         SendMessage(outMsg)

@@ -751,8 +751,6 @@ Public Class Form1
                             Dim sectionName As String = curLine.Substring(nameIndex, curLine.Length - nameIndex)
                             Dim newSection As New Section(sectionName, New List(Of TestPoint), recordName)
                             RunTestRecord.Add(newSection)
-
-                            cmbSection.Items.Add(newSection.myName)
                         ElseIf curLine(0) = "&" Then
                             Dim newName As String = curLine.Substring(1, curLine.Length - 1)
                             ' Boolean.Parse accepts the "True" and "False" that ToString writes in
@@ -1308,6 +1306,7 @@ Public Class Form1
                             myData.timeInMil.Add(deltaT)
                         End If
                     End If
+                    If Not HasSettled(myData, tpName + ":" + dev, settleTime) Then stable = False
                 Next
                 deltaT = (Date.Now - tapStart).TotalMilliseconds
             End While
@@ -1353,7 +1352,7 @@ Public Class Form1
                     futEnd = 0
                 End If
                 For j As Integer = i To i + longSumBandwidth + futEnd
-                    If i < numData Then
+                    If j < numData Then
                         longSum(i) += (currentVals(j) / (longSumBandwidth * 2 + 1))
                     Else
                         i += longSumBandwidth

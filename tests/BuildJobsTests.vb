@@ -54,6 +54,7 @@ Public Class BuildJobsTests
     Public Sub Job8_RunSendsEachStandardsCommands()
         OnForm(Sub(form, folder)
                    File.WriteAllLines(Path.Combine(folder, "GPIB0-2.replies"), {"1.5E+00,2.0E+00"})
+                   File.WriteAllLines(Path.Combine(folder, "GPIB0-1.replies"), {"0"})
                    RunProcedure(form, WriteCpm(folder, "run.cpm",
                        "*Bench,,,All standards",
                        "&Point", "False", "True",
@@ -62,6 +63,7 @@ Public Class BuildJobsTests
                        "^Fluke 5730", "0", "", "0", "", "*RST", "0",
                        "^HP 3458", "10", "V", "0", "", "NPLC 10", "0",
                        "^Fluke 8508", "250", "mV", "0", "", "", "0",
+                       "^Fluke 8508", "0", "", "0", "", "ZERO?", "0",
                        "^Yokogawa WT3000E", "100", "V", "0", "", ", Elem1", "0",
                        "^Yokogawa WT1900", "5", "A", "0", "", ", Elem2", "0",
                        "^Yokogawa WT1600", "10", "V", "0", "", ", NumElem2", "0",
@@ -70,7 +72,7 @@ Public Class BuildJobsTests
                    Assert.True(PumpUntil(Function() LogHas(form, "Finished")))
                    Assert.Equal({"OUT 10 V, 60 Hz;OPER", "OUT 1 mA", "*RST"}, Sent(folder, "GPIB0-4"))
                    Assert.Equal({"DCV 10; NPLC 10"}, Sent(folder, "GPIB0-22"))
-                   Assert.Equal({"DCV 0.250"}, Sent(folder, "GPIB0-1"))
+                   Assert.Equal({"DCV 0.250", "ZERO?"}, Sent(folder, "GPIB0-1"))
                    Assert.Equal({":NUM:ITEM1 UDC,1", ":INP:VOLT:RANG:ELEM1 10V", ":NUM:ITEM2 UDC,2", ":INP:VOLT:RANG:ELEM2 10V", ":NUM:VAL?"}, Sent(folder, "GPIB0-2"))
                    ' The element count set by the WT1600 function is kept for its monitor: two values.
                    Assert.Equal({"1.5", "2"}, CsvRows(folder).Select(Function(row) row(1)).ToArray())

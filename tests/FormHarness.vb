@@ -5,32 +5,47 @@ Imports System.Threading
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs a test on a UI thread of its own, against the default Form1 instance that the program
-''' shows (My.Forms.Form1), in a new folder that is the current directory, where the run's CSV
-''' file and the instrument stand-ins' transcripts and replies are.
+''' Runs a test on the one UI thread that all tests share (Mono's Windows Forms marshals background
+''' workers' events to the first thread that used it), against the default Form1 instance that the
+''' program shows (My.Forms.Form1), in a new folder that is the current directory, where the run's
+''' CSV file and the instrument stand-ins' transcripts and replies are.
 ''' </summary>
 Friend Module FormHarness
+    Private ReadOnly work As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly ui As Thread = StartUiThread()
+
+    Private Function StartUiThread() As Thread
+        Dim thread As New Thread(Sub()
+                                     For Each item As Action In work.GetConsumingEnumerable()
+                                         item()
+                                     Next
+                                 End Sub)
+        thread.IsBackground = True
+        thread.SetApartmentState(ApartmentState.STA)
+        thread.Start()
+        Return thread
+    End Function
+
     Friend Sub OnForm(test As Action(Of Form1, String))
         Dim folder As String = Path.Combine(Path.GetTempPath(), "gpibtest-" + Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Environment.CurrentDirectory = folder
-        Environment.SetEnvironmentVariable("INSTRUMENT_STUB_DIR", Nothing)
         Dim failure As Exception = Nothing
-        Dim ui As New Thread(Sub()
-                                 Dim form As Form1 = GPIB_Test2.My.MyProject.Forms.Form1
-                                 Try
-                                     form.Show()
-                                     Application.DoEvents()
-                                     test(form, folder)
-                                 Catch ex As Exception
-                                     failure = ex
-                                 Finally
-                                     form.Close()
-                                 End Try
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.Start()
-        ui.Join()
+        Dim done As New ManualResetEventSlim()
+        work.Add(Sub()
+                     Dim form As Form1 = GPIB_Test2.My.MyProject.Forms.Form1
+                     Try
+                         form.Show()
+                         Application.DoEvents()
+                         test(form, folder)
+                     Catch ex As Exception
+                         failure = ex
+                     Finally
+                         form.Close()
+                         done.Set()
+                     End Try
+                 End Sub)
+        done.Wait()
         If failure IsNot Nothing Then ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 

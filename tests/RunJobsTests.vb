@@ -1,0 +1,120 @@
+''' <summary>Jobs 7 and 9 to 13: runs from the Run tab, their log, CSV file and standards.</summary>
+Public Class RunJobsTests
+    Private Shared Function Held(form As Form1) As List(Of String)
+        Return CType(GetType(Form1).GetField("registeredStandards", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), List(Of String))
+    End Function
+
+    <Fact>
+    Public Sub Job7_RunLogsBeginAndFinishedAndSkipsInactiveTestPoints()
+        OnForm(Sub(form, folder)
+                   RunProcedure(form, WriteCpm(folder, "run.cpm",
+                       "*Bench,,,Sec",
+                       "&First", "False", "True", "^Fluke 5520", "1", "V", "0", "", "", "0",
+                       "&Skipped", "False", "False", "^Fluke 5520", "2", "V", "0", "", "", "0",
+                       "&Last", "False", "True", "^Fluke 5520", "3", "V", "0", "", "", "0"))
+                   Assert.Equal(1, form.tcbCalibrations.TabPages.Count)
+                   Assert.True(PumpUntil(Function() LogHas(form, "Finished: Bench")))
+                   Assert.StartsWith("Begin: Bench", form.lstLog.Items(0).ToString())
+                   Assert.Equal({"OUT 1 V", "OUT 3 V"}, Sent(folder, "GPIB0-4"))
+                   Assert.Equal(0, form.tcbCalibrations.TabPages.Count)
+                   ' Loading a run leaves the Edit tab's section list alone.
+                   Assert.Equal(0, form.cmbSection.Items.Count)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Job9_TimedMonitorStopsOnceSettledOrAtMaxTime()
+        OnForm(Sub(form, folder)
+                   File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"1450,5.0E+01"})
+                   Dim started As Date = Date.Now
+                   RunProcedure(form, WriteCpm(folder, "steady.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "5"))
+                   Assert.True(PumpUntil(Function() LogHas(form, "Finished")))
+                   Assert.True((Date.Now - started).TotalSeconds < 5)
+                   Dim rows As String()() = CsvRows(folder)
+                   Assert.True(rows.Length >= 4)
+                   Assert.All(rows, Sub(row) Assert.Equal({"Sec:TP:Yokogawa WT3000E*0", "1.45"}, row.Take(2).ToArray()))
+                   Assert.All(rows, Sub(row) Assert.True(Date.TryParse(row(2), Nothing)))
+
+                   ' A listed meter that gives no reading never settles: the monitor runs to max time.
+                   started = Date.Now
+                   RunProcedure(form, WriteCpm(folder, "unread.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Monitor", "0", "", "0", "", "HP 3458*0;", "2"))
+                   Assert.True(PumpUntil(Function() form.lstLog.Items.Cast(Of Object).Count(Function(line) line.ToString().StartsWith("Finished")) = 2))
+                   Assert.True((Date.Now - started).TotalSeconds >= 2)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Job10_WaitAddBlankDataAndMessage()
+        OnForm(Sub(form, folder)
+                   Dim started As Date = Date.Now
+                   RunProcedure(form, WriteCpm(folder, "steps.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Wait", "0", "", "0", "", "", "1",
+                       "^Add Blank Data", "0", "", "0", "", "2", "0",
+                       "^Message", "0", "", "0", "", "Connect the leads", "0"))
+                   Assert.True(PumpUntil(Function() Application.OpenForms.Cast(Of Form).Any(Function(box) box.Modal)))
+                   Assert.True((Date.Now - started).TotalSeconds >= 1)
+                   Assert.False(PumpUntil(Function() LogHas(form, "Finished"), 0.5))
+                   AcceptDialogs(1)
+                   Assert.True(PumpUntil(Function() LogHas(form, "Finished")))
+                   Assert.Equal({",NaN,", ",NaN,"}, CsvRows(folder).Select(Function(row) String.Join(",", row)).ToArray())
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Job11_CancelStopsTheRunRemovesItsTabAndFreesItsStandards()
+        OnForm(Sub(form, folder)
+                   File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"2.5E+00,5.0E+01"})
+                   RunProcedure(form, WriteCpm(folder, "endless.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Fluke 5520", "1", "V", "0", "", "", "0",
+                       "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "-1",
+                       "^Fluke 5520", "9", "V", "0", "", "", "0"))
+                   Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length >= 2))
+                   Assert.Equal({"Fluke 5520"}, Held(form))
+                   Dim cancel As Button = form.tcbCalibrations.TabPages(0).Controls.OfType(Of Button).Single()
+                   form.TabControl1.SelectedTab = form.TabPage1
+                   cancel.PerformClick()
+                   Assert.True(PumpUntil(Function() LogHas(form, "was cancelled")))
+                   Assert.Equal(0, form.tcbCalibrations.TabPages.Count)
+                   Assert.Empty(Held(form))
+                   Assert.Equal({"OUT 1 V"}, Sent(folder, "GPIB0-4"))
+                   Assert.False(LogHas(form, "Finished"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Job12_RunWaitsForAStandardAnotherRunHolds()
+        OnForm(Sub(form, folder)
+                   Dim procedure As String = WriteCpm(folder, "shared.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Fluke 5520", "1", "V", "0", "", "", "0",
+                       "^Wait", "0", "", "0", "", "", "1")
+                   RunProcedure(form, procedure)
+                   RunProcedure(form, procedure)
+                   Assert.True(LogHas(form, "Waiting for Stds: Bench"))
+                   Assert.True(PumpUntil(Function() form.lstLog.Items.Cast(Of Object).Count(Function(line) line.ToString().StartsWith("Finished")) = 2, 30))
+                   Dim log As String() = form.lstLog.Items.Cast(Of Object).Select(Function(line) line.ToString()).ToArray()
+                   Assert.True(Array.FindIndex(log, Function(line) line.StartsWith("Finished")) < Array.FindIndex(log, Function(line) line.StartsWith("Continuing")))
+                   Assert.Equal({"OUT 1 V", "OUT 1 V"}, Sent(folder, "GPIB0-4"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Job13_FailureIsLoggedAndReleasesStandards()
+        OnForm(Sub(form, folder)
+                   File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"no reading"})
+                   RunProcedure(form, WriteCpm(folder, "broken.cpm",
+                       "*Bench,,,Sec", "&TP", "False", "True",
+                       "^Fluke 5520", "1", "V", "0", "", "", "0",
+                       "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "2"))
+                   Assert.True(PumpUntil(Function() LogHas(form, "Error: Bench")))
+                   Assert.Empty(Held(form))
+                   Assert.Equal(0, form.tcbCalibrations.TabPages.Count)
+               End Sub)
+    End Sub
+End Class
