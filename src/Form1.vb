@@ -186,7 +186,7 @@ Public Class Form1
     End Sub
 
     Private Sub cmbSection_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSection.SelectedIndexChanged
-        If cmbSection.Items.Count > 0 Then
+        If cmbSection.SelectedIndex >= 0 Then
             LoadEditSection(cmbSection.SelectedIndex)
         End If
     End Sub

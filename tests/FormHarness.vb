@@ -126,6 +126,20 @@ Friend Module FormHarness
         Return Directory.GetFiles(folder, "*.csv").SelectMany(AddressOf IO.File.ReadAllLines).Select(Function(row) row.Split(","c)).ToArray()
     End Function
 
+    ''' <summary>Raises a control's event as the user's mouse or keyboard would, such as "MouseUp" or "KeyPress".</summary>
+    Friend Sub Raise(control As Control, name As String, args As EventArgs)
+        GetType(Control).GetMethod("On" + name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {args})
+    End Sub
+
+    Friend Function Mouse(button As MouseButtons, Optional clicks As Integer = 1) As MouseEventArgs
+        Return New MouseEventArgs(button, clicks, 5, 5, 0)
+    End Function
+
+    ''' <summary>Reads one of Form1's private fields.</summary>
+    Friend Function Field(target As Form1, name As String) As Object
+        Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
     ''' <summary>Calls one of Form1's private methods, for the rules that the jobs rest on.</summary>
     Friend Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
         Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)

@@ -1,7 +1,7 @@
 ''' <summary>Jobs 7 and 9 to 13: runs from the Run tab, their log, CSV file and standards.</summary>
 Public Class RunJobsTests
     Private Shared Function Held(form As Form1) As List(Of String)
-        Return CType(GetType(Form1).GetField("registeredStandards", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), List(Of String))
+        Return CType(Field(form, "registeredStandards"), List(Of String))
     End Function
 
     <Fact>
