@@ -209,6 +209,8 @@ Public Class Form1
                 ' Selecting the neighbour raises cmbSection_SelectedIndexChanged, which loads that
                 ' section.
                 cmbSection.SelectedIndex = i
+            Else
+                clbTestRecord.Items.Clear()
             End If
         End If
     End Sub

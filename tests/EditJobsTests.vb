@@ -51,6 +51,10 @@ Public Class EditJobsTests
                    Assert.Equal({"Soak"}, Texts(form.cmbSection.Items))
                    Assert.Equal({"Soak"}, Sections(form))
                    Assert.Equal(0, form.cmbSection.SelectedIndex)
+                   form.btnAddTPAfter.PerformClick()
+                   form.btnRemoveSection.PerformClick()
+                   Assert.Empty(form.cmbSection.Items)
+                   Assert.Empty(form.clbTestRecord.Items)
                End Sub)
     End Sub
 
