@@ -152,7 +152,7 @@ Public Class EditJobsTests
     Public Sub FunctionLabelsLeaveOutEmptyUnitsAndTestPointsKeepTheirOwnFunctions()
         OnForm(Sub(form, folder)
                    form.TabControl1.SelectedTab = form.TabPage2
-                   GPIB_Test2.My.MyProject.Forms.Form1.AddSection("Sec")
+                   form.AddSection("Sec")
                    Compose(form, "Fluke 5730", 0, "", 0, 0, "", "Reset")
                    form.btnAddFuncAfter.PerformClick()
                    Compose(form, "Yokogawa WT500", 0, "", 0, 50, "Hz")

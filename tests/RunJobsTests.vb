@@ -84,6 +84,9 @@ Public Class RunJobsTests
                    Assert.Empty(Held(form))
                    Assert.Equal({"OUT 1 V"}, Sent(folder, "GPIB0-4"))
                    Assert.False(LogHas(form, "Finished"))
+                   ' A monitor with max time -1 recorded its readings until the cancel.
+                   Assert.NotEmpty(CsvRows(folder))
+                   Assert.All(CsvRows(folder), Sub(row) Assert.Equal({"Sec:TP:Yokogawa WT3000E*0", "2.5"}, row.Take(2).ToArray()))
                End Sub)
     End Sub
 
