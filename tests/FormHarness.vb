@@ -64,7 +64,7 @@ Friend Module FormHarness
     ''' Presses the default button of the next modal windows that open (message boxes, file
     ''' dialogs), as a user would, on whichever thread shows them.
     ''' </summary>
-    Friend Function AcceptDialogs(count As Integer) As Thread
+    Friend Sub AcceptDialogs(count As Integer)
         Dim answerer As New Thread(Sub()
                                        Dim answered As New HashSet(Of Form)
                                        Dim deadline As Date = Date.Now.AddSeconds(30)
@@ -83,29 +83,34 @@ Friend Module FormHarness
                                    End Sub)
         answerer.IsBackground = True
         answerer.Start()
-        Return answerer
-    End Function
+    End Sub
 
-    ''' <summary>Opens a .cpm file through the Edit tab's Open button and its file dialog.</summary>
-    Friend Sub EditOpen(form As Form1, file As String)
-        form.TabControl1.SelectedTab = form.TabPage2
+    ''' <summary>Picks a .cpm file with a tab's button and the file dialog that it opens.</summary>
+    Private Sub Browse(form As Form1, tab As TabPage, button As Button, file As String)
+        form.TabControl1.SelectedTab = tab
         form.OpenFileDialog1.FileName = file
         AcceptDialogs(1)
-        form.btnEditOpen.PerformClick()
+        button.PerformClick()
+    End Sub
+
+    ''' <summary>Opens a .cpm file through the Edit tab's Open button.</summary>
+    Friend Sub EditOpen(form As Form1, file As String)
+        Browse(form, form.TabPage2, form.btnEditOpen, file)
     End Sub
 
     ''' <summary>Loads a .cpm file through the Run tab's Browse button and runs it with the RunDialog's OK.</summary>
     Friend Sub RunProcedure(form As Form1, file As String)
-        form.TabControl1.SelectedTab = form.TabPage1
-        form.OpenFileDialog1.FileName = file
-        AcceptDialogs(1)
-        form.btnRunBrowseCal.PerformClick()
+        Browse(form, form.TabPage1, form.btnRunBrowseCal, file)
         form.btnRun.PerformClick()
         GPIB_Test2.My.MyProject.Forms.RunDialog.btnOK.PerformClick()
     End Sub
 
+    Friend Function LogLines(form As Form1) As String()
+        Return form.lstLog.Items.Cast(Of Object).Select(Function(line) line.ToString()).ToArray()
+    End Function
+
     Friend Function LogHas(form As Form1, text As String) As Boolean
-        Return form.lstLog.Items.Cast(Of Object).Any(Function(line) line.ToString().Contains(text))
+        Return LogLines(form).Any(Function(line) line.Contains(text))
     End Function
 
     ''' <summary>Writes a procedure file from its lines, in the layout that Save writes.</summary>

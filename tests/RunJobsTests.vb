@@ -42,7 +42,7 @@ Public Class RunJobsTests
                    RunProcedure(form, WriteCpm(folder, "unread.cpm",
                        "*Bench,,,Sec", "&TP", "False", "True",
                        "^Monitor", "0", "", "0", "", "HP 3458*0;", "2"))
-                   Assert.True(PumpUntil(Function() form.lstLog.Items.Cast(Of Object).Count(Function(line) line.ToString().StartsWith("Finished")) = 2))
+                   Assert.True(PumpUntil(Function() LogLines(form).Count(Function(line) line.StartsWith("Finished")) = 2))
                    Assert.True((Date.Now - started).TotalSeconds >= 2)
                End Sub)
     End Sub
@@ -100,8 +100,8 @@ Public Class RunJobsTests
                    RunProcedure(form, procedure)
                    RunProcedure(form, procedure)
                    Assert.True(LogHas(form, "Waiting for Stds: Bench"))
-                   Assert.True(PumpUntil(Function() form.lstLog.Items.Cast(Of Object).Count(Function(line) line.ToString().StartsWith("Finished")) = 2, 30))
-                   Dim log As String() = form.lstLog.Items.Cast(Of Object).Select(Function(line) line.ToString()).ToArray()
+                   Assert.True(PumpUntil(Function() LogLines(form).Count(Function(line) line.StartsWith("Finished")) = 2, 30))
+                   Dim log As String() = LogLines(form)
                    Assert.True(Array.FindIndex(log, Function(line) line.StartsWith("Finished")) < Array.FindIndex(log, Function(line) line.StartsWith("Continuing")))
                    Assert.Equal({"OUT 1 V", "OUT 1 V"}, Sent(folder, "GPIB0-4"))
                End Sub)
