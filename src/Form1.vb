@@ -1133,6 +1133,10 @@ Public Class Form1
         Else
             System.Threading.Thread.Sleep(10000)
         End If
+        ' A cancel that came during the section's last function or the 10 s wait.
+        If worker.CancellationPending Then
+            e.Cancel = True
+        End If
 
         ' Result is set even when e.Cancel is True. RunWorkerCompleted then takes its Cancelled
         ' branch and does not read it.

@@ -69,24 +69,34 @@ Public Class RunJobsTests
     Public Sub Job11_CancelStopsTheRunRemovesItsTabAndFreesItsStandards()
         OnForm(Sub(form, folder)
                    File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"2.5E+00,5.0E+01"})
-                   RunProcedure(form, WriteCpm(folder, "endless.cpm",
-                       "*Bench,,,Sec", "&TP", "False", "True",
+                   ' The monitor with max time -1, which only a cancel ends, is the first section's last function.
+                   RunProcedure(form, WriteCpm(folder, "long.cpm",
+                       "*Long,,,L1", "&TP", "False", "True",
                        "^Fluke 5520", "1", "V", "0", "", "", "0",
                        "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "-1",
-                       "^Fluke 5520", "9", "V", "0", "", "", "0"))
+                       "*Long,,,L2", "&TP", "False", "True",
+                       "^HP 3458", "5", "V", "0", "", "", "0"))
+                   ' A run that needs the calibrator the first one holds waits for it.
+                   RunProcedure(form, WriteCpm(folder, "queued.cpm",
+                       "*Queued,,,Q", "&TP", "False", "True",
+                       "^Fluke 5520", "3", "V", "0", "", "", "0"))
+                   Assert.True(LogHas(form, "Waiting for Stds: Queued"))
                    Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length >= 2))
                    Assert.Equal({"Fluke 5520"}, Held(form))
-                   Dim cancel As Button = form.tcbCalibrations.TabPages(0).Controls.OfType(Of Button).Single()
                    form.TabControl1.SelectedTab = form.TabPage1
-                   cancel.PerformClick()
-                   Assert.True(PumpUntil(Function() LogHas(form, "was cancelled")))
+                   For Each tab As TabPage In form.tcbCalibrations.TabPages.Cast(Of TabPage).ToList()
+                       form.tcbCalibrations.SelectedTab = tab
+                       tab.Controls.OfType(Of Button).Single().PerformClick()
+                   Next
+                   Assert.True(PumpUntil(Function() LogHas(form, "Long was cancelled") And LogHas(form, "Queued was cancelled")), String.Join("|", LogLines(form)))
                    Assert.Equal(0, form.tcbCalibrations.TabPages.Count)
                    Assert.Empty(Held(form))
                    Assert.Equal({"OUT 1 V"}, Sent(folder, "GPIB0-4"))
-                   Assert.False(LogHas(form, "Finished"))
-                   ' A monitor with max time -1 recorded its readings until the cancel.
+                   Assert.Empty(Sent(folder, "GPIB0-22"))
+                   Assert.False(LogHas(form, "Continuing") Or LogHas(form, "Finished"))
+                   ' The monitor recorded its readings until the cancel.
                    Assert.NotEmpty(CsvRows(folder))
-                   Assert.All(CsvRows(folder), Sub(row) Assert.Equal({"Sec:TP:Yokogawa WT3000E*0", "2.5"}, row.Take(2).ToArray()))
+                   Assert.All(CsvRows(folder), Sub(row) Assert.Equal({"L1:TP:Yokogawa WT3000E*0", "2.5"}, row.Take(2).ToArray()))
                End Sub)
     End Sub
 
