@@ -83,7 +83,6 @@ Public Class RunJobsTests
                    Assert.True(LogHas(form, "Waiting for Stds: Queued"))
                    Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length >= 2))
                    Assert.Equal({"Fluke 5520"}, Held(form))
-                   form.TabControl1.SelectedTab = form.TabPage1
                    For Each tab As TabPage In form.tcbCalibrations.TabPages.Cast(Of TabPage).ToList()
                        form.tcbCalibrations.SelectedTab = tab
                        tab.Controls.OfType(Of Button).Single().PerformClick()
