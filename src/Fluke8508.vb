@@ -95,7 +95,8 @@ Public Class Fluke8508
 
         If needsZeroCheck Then
             Dim done = True
-            ' Reads that throw GpibException are retried; the first successful read ends the loop.
+            ' The first successful read ends the loop. A read that throws GpibException, such as a
+            ' time-out from a meter that does not answer, stops the run with that error.
             ' A reply containing "1" means the zero failed.
             While done
                 Try
@@ -104,7 +105,7 @@ Public Class Fluke8508
                     End If
                     done = False
                 Catch ex As GpibException
-
+                    Throw
                 End Try
 
             End While
@@ -124,13 +125,14 @@ Public Class Fluke8508
         Dim keepGoing = True
         SendMessage(msg)
 
-        ' Loops until a non-empty reply arrives, so ParseOutput never gets an empty string.
+        ' Loops until a non-empty reply arrives, so ParseOutput never gets an empty string. A read
+        ' that throws GpibException, such as a time-out, stops the run with that error.
         While keepGoing
             Try
                 reply = myDevice.ReadString()
                 If reply <> "" Then keepGoing = False
             Catch ex As GpibException
-
+                Throw
             End Try
         End While
 

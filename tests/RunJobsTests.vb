@@ -119,14 +119,18 @@ Public Class RunJobsTests
     <Fact>
     Public Sub Job13_FailureIsLoggedAndReleasesStandards()
         OnForm(Sub(form, folder)
-                   File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"no reading"})
+                   ' The 8508 gives no reply to its zero check, nor to a monitor's reading.
                    RunProcedure(form, WriteCpm(folder, "broken.cpm",
                        "*Bench,,,Sec", "&TP", "False", "True",
                        "^Fluke 5520", "1", "V", "0", "", "", "0",
-                       "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "2"))
+                       "^Fluke 8508", "0", "", "0", "", "ZERO?", "0"))
                    Assert.True(PumpUntil(Function() LogHas(form, "Error: Bench")))
                    Assert.Empty(Held(form))
                    Assert.Equal(0, form.tcbCalibrations.TabPages.Count)
+                   RunProcedure(form, WriteCpm(folder, "unread.cpm",
+                       "*Unread,,,Sec", "&TP", "False", "True",
+                       "^Monitor", "0", "", "0", "", "Fluke 8508*0;", "-1"))
+                   Assert.True(PumpUntil(Function() LogHas(form, "Error: Unread")))
                End Sub)
     End Sub
 End Class
