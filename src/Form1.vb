@@ -121,7 +121,12 @@ Public Class Form1
         ' section starts with a "*" line: test record name, ",,," and section name. Each test
         ' point has a "&" name line, then execLast and isActive. Each function has a "^" name
         ' line, then primary value, primary unit, secondary value, secondary unit, alt command and
-        ' max time, one per line. An existing file at editPath is overwritten.
+        ' max time, one per line. An existing file at editPath is overwritten. With no file opened
+        ' or saved yet, Save asks for one as Save As does.
+        If editPath = "" Then
+            btnSaveAs_Click(sender, e)
+            Exit Sub
+        End If
         Dim sw As New System.IO.StreamWriter(editPath)
         For Each sect As Section In EditTestRecord
             Dim tp As TestPoint

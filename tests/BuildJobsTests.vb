@@ -33,8 +33,15 @@ Public Class BuildJobsTests
     <Fact>
     Public Sub Job6_SaveAsWritesWhatOpenReadsAndSaveWritesTheOpenFile()
         OnForm(Sub(form, folder)
-                   EditOpen(form, WriteCpm(folder, "bench.cpm", Procedure))
                    Dim copy As String = Path.Combine(folder, "copy.cpm")
+                   ' Save before any file is opened or saved asks for one, as Save As does.
+                   form.TabControl1.SelectedTab = form.TabPage2
+                   form.SaveFileDialog1.FileName = Path.Combine(folder, "new.cpm")
+                   AcceptDialogs(2)
+                   form.btnSave.PerformClick()
+                   Assert.True(File.Exists(Path.Combine(folder, "new.cpm")))
+
+                   EditOpen(form, WriteCpm(folder, "bench.cpm", Procedure))
                    form.SaveFileDialog1.FileName = copy
                    AcceptDialogs(2)
                    form.btnSaveAs.PerformClick()
