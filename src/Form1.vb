@@ -1234,11 +1234,11 @@ Public Class Form1
                     If Not dev.Contains("Fluke 5790") Then
                         If dev.Contains("Fluke 8508") Then
                             Dim reader As New Fluke8508(1)
-                            myData.myVals.Add(reader.Monitor)
+                            myData.myVals.Add(Double.Parse(reader.Monitor, Globalization.CultureInfo.InvariantCulture))
                         ElseIf dev.Contains("HP 3458") Then
                         ElseIf dev.Contains("Yokogawa WT3000E") Then
                             Dim reader As New YokogawaWT3000E(6)
-                            myData.myVals.Add(reader.Monitor)
+                            myData.myVals.Add(Double.Parse(reader.Monitor, Globalization.CultureInfo.InvariantCulture))
                         End If
                     End If
                     myData.valNames.Add(tpName + ":" + dev)
@@ -1273,7 +1273,7 @@ Public Class Form1
                             Dim val As Double = 0
                             ' On a failed parse TryParse sets val to 0, so a row is still stored
                             ' with 0.
-                            Double.TryParse(reader.Monitor, val)
+                            Double.TryParse(reader.Monitor, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, val)
                             ' Readings of 725 or more in magnitude are divided by 1000; 1450 is
                             ' stored as 1.45 and -800 as -0.8.
                             If Math.Abs(val) >= 725 Then
@@ -1286,7 +1286,7 @@ Public Class Form1
                         ElseIf dev.Contains("Yokogawa WT1900") Then
                             Dim reader As New YokogawaWT1900E(6)
                             Dim val As Double = 0
-                            Double.TryParse(reader.Monitor, val)
+                            Double.TryParse(reader.Monitor, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, val)
                             myData.myVals.Add(val)
                             myData.valNames.Add(tpName + ":" + dev)
                             myData.timeStamps.Add(Date.Now.ToString)
@@ -1307,7 +1307,7 @@ Public Class Form1
                         ElseIf dev.Contains("Yokogawa WT500") Then
                             Dim reader As New YokogawaWT500("6")
                             Dim val As Double = 0
-                            Double.TryParse(reader.Monitor, val)
+                            Double.TryParse(reader.Monitor, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, val)
                             If Math.Abs(val) >= 725 Then
                                 val = val / 1000
                             End If

@@ -248,7 +248,7 @@ Public Class YokogawaWT1600
     ''' <summary>
     ''' Returns the first nElem comma-separated fields, or one field when nElem is 0 or less. For
     ''' example, "1.5E+00,2.0E+00" with nElem 2 gives {1.5, 2.0}. Fewer fields than nElem makes the
-    ''' index throw. Parsing uses the current culture.
+    ''' index throw. Parsing uses the invariant culture, in which the analyzer writes its numbers.
     ''' </summary>
     Private Function ParseOutput(strOutput As String) As Generic.List(Of Double)
         Dim arrOutput() As String = strOutput.Split(CType(",", Char))
@@ -258,11 +258,11 @@ Public Class YokogawaWT1600
                 x.Add(0.0)
                 ' A list element is passed ByRef, so VB writes the parsed value back after the
                 ' call. A field that fails to parse leaves 0.
-                Double.TryParse(arrOutput(i - 1), x(i - 1))
+                Double.TryParse(arrOutput(i - 1), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, x(i - 1))
             Next
         Else
             x.Add(0.0)
-            Double.TryParse(arrOutput(0), x(0))
+            Double.TryParse(arrOutput(0), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, x(0))
         End If
         Return x
     End Function

@@ -123,8 +123,9 @@ Public Class YokogawaWT1900E
 
     Private Function ParseOutput(strOutput As String) As String
         Dim pEnd As Integer
-        ' A reply with no comma gives -1 here, and Substring then throws.
+        ' A reply with no comma is returned whole.
         pEnd = strOutput.IndexOf(",")
+        If pEnd < 0 Then pEnd = strOutput.Length
         Return strOutput.Substring(0, pEnd)
     End Function
 

@@ -195,8 +195,9 @@ Public Class YokogawaWT500
     End Function
 
     Private Function ParseOutput(strOutput As String) As String
-        ' The reply must hold a comma, and only the first value is returned.
+        ' Only the first value is returned; a reply without a comma is that value.
         Dim firstComma As Integer = strOutput.IndexOf(",")
+        If firstComma < 0 Then firstComma = strOutput.Length
         Dim output As String = strOutput.Substring(0, firstComma)
         Return output
     End Function

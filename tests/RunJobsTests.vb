@@ -48,6 +48,36 @@ Public Class RunJobsTests
     End Sub
 
     <Fact>
+    Public Sub Job9_AnalyzersNumbersAreReadAlikeOnAMachineWithDecimalCommas()
+        Dim machine As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+            OnForm(Sub(form, folder)
+                       Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
+                       File.WriteAllLines(Path.Combine(folder, "GPIB0-2.replies"), {"1.5E+00,2.0E+00"})
+                       ' A reply of one value, with no comma after it.
+                       File.WriteAllLines(Path.Combine(folder, "GPIB0-6.replies"), {"1.25E+00"})
+                       RunProcedure(form, WriteCpm(folder, "timed.cpm",
+                           "*Bench,,,Sec", "&TP", "False", "True",
+                           "^Monitor", "0", "", "0", "", "Yokogawa WT1600*0;Yokogawa WT1900*0;Yokogawa WT500*0;Yokogawa WT3000E*0;", "1"))
+                       Assert.True(PumpUntil(Function() LogHas(form, "Finished")), String.Join("|", LogLines(form)))
+                       RunProcedure(form, WriteCpm(folder, "open.cpm",
+                           "*Open,,,Sec", "&TP", "False", "True",
+                           "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "-1"))
+                       Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length > 0))
+                       form.tcbCalibrations.TabPages(0).Controls.OfType(Of Button).Single().PerformClick()
+                       Assert.True(PumpUntil(Function() LogHas(form, "Open was cancelled")))
+                       Dim values As String() = Directory.GetFiles(folder, "*.csv").SelectMany(AddressOf File.ReadAllLines).Select(Function(row) row.Substring(row.IndexOf("*0,") + 3)).ToArray()
+                       Assert.Contains(values, Function(value) value.StartsWith("1,5,"))
+                       Assert.Equal(values.Length, values.Count(Function(value) value.StartsWith("1,5,") Or value.StartsWith("1,25,")))
+                   End Sub)
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
+            OnForm(Sub(form, folder) Threading.Thread.CurrentThread.CurrentCulture = machine)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job10_WaitAddBlankDataAndMessage()
         OnForm(Sub(form, folder)
                    Dim started As Date = Date.Now
