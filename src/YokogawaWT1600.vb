@@ -64,9 +64,9 @@ Public Class YokogawaWT1600
                 End If
                 'parse the command modifier to get the element number
                 Dim eNo As String
-                ' eNo is pasted into commands as it stands. It is "-1" when "Elem" is absent and
-                ' keeps any spaces.
-                eNo = GetElementNum(sf.altCommand, "Elem")
+                ' eNo is pasted into commands as it stands. It is "1" when "Elem" is absent and
+                ' keeps any spaces. The "Elem" inside "NumElem" is not the element key.
+                eNo = GetElementNum(sf.altCommand.Replace("NumElem", ""), "Elem")
 
                 ' A secondary unit other than Hz means two quantities, so both ranges are set and
                 ' power is measured.
@@ -269,9 +269,9 @@ Public Class YokogawaWT1600
 
 
     ''' <summary>
-    ''' Returns the text between strKey and the next comma, or "-1" if strKey is absent. For
+    ''' Returns the text between strKey and the next comma, or "1" if strKey is absent. For
     ''' example, "Elem2, Ext. Sensor" gives "2". The first "Elem" found may be the one inside
-    ''' "NumElem".
+    ''' "NumElem", so the caller drops "NumElem" first.
     ''' </summary>
     Private Function GetElementNum(strCommand As String, strKey As String) As String
         Dim pStart As Integer
@@ -280,7 +280,7 @@ Public Class YokogawaWT1600
 
         pStart = strCommand.IndexOf(strKey)
         If pStart < 0 Then
-            sParse = "-1"
+            sParse = "1"
         Else
             pEnd = strCommand.IndexOf(",", pStart)
             pStart = pStart + strKey.Length

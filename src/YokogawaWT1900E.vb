@@ -39,7 +39,8 @@ Public Class YokogawaWT1900E
             End If
             'parse the command modifier to get the element number
             Dim eNo As String
-            eNo = GetElementNum(sf.altCommand, "Elem")
+            ' The "Elem" inside "NumElem" is not the element key; without "Elem" this gives "1".
+            eNo = GetElementNum(sf.altCommand.Replace("NumElem", ""), "Elem")
 
             If CBool(Not sf.secondaryUnit.Contains("Hz") And (sf.secondaryUnit <> "")) Then
                 If sf.altCommand.Contains("Ext. Sensor") Then
@@ -136,7 +137,7 @@ Public Class YokogawaWT1900E
 
         pStart = strCommand.IndexOf(strKey)
         If pStart < 0 Then
-            sParse = "-1"
+            sParse = "1"
         Else
             pEnd = strCommand.IndexOf(",", pStart)
             pStart = pStart + strKey.Length

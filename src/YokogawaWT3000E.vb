@@ -37,9 +37,9 @@ Public Class YokogawaWT3000E
                     secondaryunitUnit = sf.secondaryUnit.Last
                 End If
                 Dim elementNum As String
-                ' For "Power Elem2,Hz" this gives "2". Without "Elem" it gives "-1", which goes
-                ' into every command as is.
-                elementNum = GetElementNum(sf.altCommand, "Elem")
+                ' For "Power Elem2,Hz" this gives "2". Without "Elem" it gives "1". The "Elem"
+                ' inside "NumElem" is not the element key.
+                elementNum = GetElementNum(sf.altCommand.Replace("NumElem", ""), "Elem")
 
                 ' Single Power Measurement Function
                 If Not sf.secondaryUnit.Contains("Hz") And sf.secondaryUnit <> "" Then
@@ -162,7 +162,7 @@ Public Class YokogawaWT3000E
     Private Function GetElementNum(strCommand As String, strKey As String) As String
         Dim elemStart As Integer = strCommand.IndexOf(strKey)
         If (elemStart < 0) Then
-            Return "-1"
+            Return "1"
         End If
         Dim elemEnd As Integer = strCommand.IndexOf(",", elemStart)
         elemStart += strKey.Length

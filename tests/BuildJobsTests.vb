@@ -72,15 +72,17 @@ Public Class BuildJobsTests
                        "^Fluke 8508", "250", "mV", "0", "", "", "0",
                        "^Fluke 8508", "0", "", "0", "", "ZERO?", "0",
                        "^Yokogawa WT3000E", "100", "V", "0", "", ", Elem1", "0",
-                       "^Yokogawa WT1900", "5", "A", "0", "", ", Elem2", "0",
+                       "^Yokogawa WT1900", "5", "A", "0", "", ", NumElem4, Elem2", "0",
                        "^Yokogawa WT1600", "10", "V", "0", "", ", NumElem2", "0",
                        "^Monitor", "0", "", "0", "", "Yokogawa WT1600*0;", "0",
-                       "^Yokogawa WT500", "2", "A", "50", "Hz", ", Elem1", "0"))
+                       "^Yokogawa WT1600", "5", "V", "0", "", ", NumElem0, Elem2", "0",
+                       "^Yokogawa WT500", "2", "A", "50", "Hz", "", "0"))
                    Assert.True(PumpUntil(Function() LogHas(form, "Finished")))
                    Assert.Equal({"OUT 10 V, 60 Hz;OPER", "OUT 1 mA", "*RST"}, Sent(folder, "GPIB0-4"))
                    Assert.Equal({"DCV 10; NPLC 10"}, Sent(folder, "GPIB0-22"))
                    Assert.Equal({"DCV 0.250", "ZERO?"}, Sent(folder, "GPIB0-1"))
-                   Assert.Equal({":NUM:ITEM1 UDC,1", ":INP:VOLT:RANG:ELEM1 10V", ":NUM:ITEM2 UDC,2", ":INP:VOLT:RANG:ELEM2 10V", ":NUM:VAL?"}, Sent(folder, "GPIB0-2"))
+                   Assert.Equal({":NUM:ITEM1 UDC,1", ":INP:VOLT:RANG:ELEM1 10V", ":NUM:ITEM2 UDC,2", ":INP:VOLT:RANG:ELEM2 10V", ":NUM:VAL?",
+                                 ":NUM:ITEM1 UDC,2", ":INP:VOLT:RANG:ELEM2 5V"}, Sent(folder, "GPIB0-2"))
                    ' The element count set by the WT1600 function is kept for its monitor: two values.
                    Assert.Equal({"1.5", "2"}, CsvRows(folder).Select(Function(row) row(1)).ToArray())
                    Assert.Equal({":INP:CURR:MODE:ELEM1 DC", ":INP:VOLT:MODE:ELEM1 DC", ":INP:VOLT:RANG:ELEM1 100V", ":NUM:ITEM1 U,1,TOTAL",
