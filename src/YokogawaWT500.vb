@@ -190,6 +190,8 @@ Public Class YokogawaWT500
             Dim sRecv As StringBuilder = New StringBuilder(256)
 
             Dim recvResult As Integer = myEthDevice.Receive(m_iID, sRecv, iLen, iRecvLen)
+            ' A failed receive is an error, as a time-out on GPIB is.
+            If recvResult <> 0 Then Throw New InvalidOperationException("Error with Yokogawa WT500 receive")
             result = sRecv.ToString()
         End If
         Return ParseOutput(result)
@@ -215,7 +217,10 @@ Public Class YokogawaWT500
         Return strCommand.Substring(elemStart, elemEnd - elemStart)
     End Function
     Public Sub FreeDevice()
-        ' Only the TMCTL connection is finished. The GPIB device is not touched.
-        myEthDevice.Finish(m_iID)
+        If isGPIB Then
+            myGPIBDevice.Dispose()
+        Else
+            myEthDevice.Finish(m_iID)
+        End If
     End Sub
 End Class

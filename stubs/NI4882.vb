@@ -13,6 +13,7 @@ Namespace NationalInstruments.NI4882
     End Class
 
     Public Class Device
+        Implements System.IDisposable
         Private ReadOnly name As String
         Public Property IOTimeout As TimeoutValue
 
@@ -21,6 +22,9 @@ Namespace NationalInstruments.NI4882
         End Sub
 
         Public Sub Clear()
+        End Sub
+
+        Public Sub Dispose() Implements System.IDisposable.Dispose
         End Sub
 
         Public Sub Write(data As String)
