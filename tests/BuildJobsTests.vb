@@ -81,10 +81,15 @@ Public Class BuildJobsTests
                    Assert.Equal({"OUT 10 V, 60 Hz;OPER", "OUT 1 mA", "*RST"}, Sent(folder, "GPIB0-4"))
                    Assert.Equal({"DCV 10; NPLC 10"}, Sent(folder, "GPIB0-22"))
                    Assert.Equal({"DCV 0.250", "ZERO?"}, Sent(folder, "GPIB0-1"))
+                   ' A timed Monitor with max time 0 reads again while under a millisecond has passed, so a run of reads counts as one.
+                   Dim wt1600 As String() = Sent(folder, "GPIB0-2")
                    Assert.Equal({":NUM:ITEM1 UDC,1", ":INP:VOLT:RANG:ELEM1 10V", ":NUM:ITEM2 UDC,2", ":INP:VOLT:RANG:ELEM2 10V", ":NUM:VAL?",
-                                 ":NUM:ITEM1 UDC,2", ":INP:VOLT:RANG:ELEM2 5V"}, Sent(folder, "GPIB0-2"))
-                   ' The element count set by the WT1600 function is kept for its monitor: two values.
-                   Assert.Equal({"1.5", "2"}, CsvRows(folder).Select(Function(row) row(1)).ToArray())
+                                 ":NUM:ITEM1 UDC,2", ":INP:VOLT:RANG:ELEM2 5V"},
+                                wt1600.Where(Function(line, i) i = 0 OrElse line <> ":NUM:VAL?" OrElse wt1600(i - 1) <> line).ToArray())
+                   ' The element count set by the WT1600 function is kept for its monitor: each reading gives two values.
+                   Dim values As String() = CsvRows(folder).Select(Function(row) row(1)).ToArray()
+                   Assert.NotEmpty(values)
+                   Assert.Equal(Enumerable.Repeat({"1.5", "2"}, values.Length \ 2).SelectMany(Function(pair) pair).ToArray(), values)
                    Assert.Equal({":INP:CURR:MODE:ELEM1 DC", ":INP:VOLT:MODE:ELEM1 DC", ":INP:VOLT:RANG:ELEM1 100V", ":NUM:ITEM1 U,1,TOTAL",
                                  ":NUM:ITEM1 IDC,2,TOTAL", ":INP:CURR:RANG:ELEM2 5A",
                                  ":NUM:ITEM1 IRMS,1,TOTAL", ":INP:CURR:RANG:ELEM1 2A"}, Sent(folder, "GPIB0-6"))
