@@ -1294,7 +1294,7 @@ Public Class Form1
                         ElseIf dev.Contains("Yokogawa WT1600") Then
                             Dim reader As New YokogawaWT1600(2)
                             Dim tempName As String = tpName + ":" + dev
-                            Dim tempDate As Date = Date.Now.ToString
+                            Dim tempDate As String = Date.Now.ToString
                             Dim tempMil As Long = deltaT
                             ' All values from one reading share the same name, time stamp and
                             ' elapsed time.
@@ -1311,7 +1311,7 @@ Public Class Form1
                             If Math.Abs(val) >= 725 Then
                                 val = val / 1000
                             End If
-                            myData.myVals.Add(val.ToString)
+                            myData.myVals.Add(val)
                             myData.valNames.Add(tpName + ":" + dev)
                             myData.timeStamps.Add(Date.Now.ToString)
                             myData.timeInMil.Add(deltaT)
@@ -1394,8 +1394,7 @@ Public Class Form1
         Dim sw As New System.IO.StreamWriter(myCollected.savePath, True)
         If sw IsNot Nothing Then
             For i As Integer = myCollected.saveIndex To (myCollected.myVals.Count - 1)
-                Dim newline As String = myCollected.valNames(i).ToString + "," + myCollected.myVals(i).ToString + "," + myCollected.timeStamps(i)
-                sw.WriteLine(myCollected.valNames(i).ToString + "," + myCollected.myVals(i).ToString + "," + myCollected.timeStamps(i))
+                sw.WriteLine(myCollected.valNames(i) + "," + myCollected.myVals(i).ToString + "," + myCollected.timeStamps(i))
             Next
             sw.Close()
         End If

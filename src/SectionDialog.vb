@@ -22,7 +22,7 @@ Public Class SectionDialog
 
     Private Sub txtName_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtName.KeyPress
         ' Enter in the text box acts like the Add button.
-        If (e.KeyChar = UCase(ControlChars.Cr)) Then
+        If (e.KeyChar = ControlChars.Cr) Then
             btnAdd_Click(sender, New System.EventArgs())
         End If
     End Sub

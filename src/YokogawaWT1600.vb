@@ -52,14 +52,14 @@ Public Class YokogawaWT1600
         ' Otherwise every element from 1 to nElem gets the same setup, with item i reading element
         ' i.
         If nElem < 1 Then
-            If CBool(sf.primaryUnit <> "") Then
+            If sf.primaryUnit <> "" Then
                 Dim UnitQ As String
                 Dim sUnitQ As String
                 ' Only the last character of a unit is compared, so "mA" counts as A and "kV" as
                 ' V.
                 UnitQ = sf.primaryUnit.Last
                 sUnitQ = ""
-                If CBool(sf.secondaryUnit <> "") Then
+                If sf.secondaryUnit <> "" Then
                     sUnitQ = sf.secondaryUnit.Last
                 End If
                 'parse the command modifier to get the element number
@@ -70,7 +70,7 @@ Public Class YokogawaWT1600
 
                 ' A secondary unit other than Hz means two quantities, so both ranges are set and
                 ' power is measured.
-                If CBool(Not sf.secondaryUnit.Contains("Hz") And (sf.secondaryUnit <> "")) Then
+                If Not sf.secondaryUnit.Contains("Hz") And sf.secondaryUnit <> "" Then
                     If sf.altCommand.Contains("Ext. Sensor") Then
                         Dim vRange As Integer
                         ' Ranges are rounded up to a whole number, so 2.3 V gives "3V". Negative
@@ -153,16 +153,16 @@ Public Class YokogawaWT1600
             ' Unlike the single-element path, there is no external-sensor case for one quantity,
             ' and only the secondary unit selects RMS.
             For i As Integer = 1 To nElem
-                If CBool(sf.primaryUnit <> "") Then
+                If sf.primaryUnit <> "" Then
                     Dim UnitQ As String
                     Dim sUnitQ As String
                     UnitQ = sf.primaryUnit.Last
                     sUnitQ = ""
-                    If CBool(sf.secondaryUnit <> "") Then
+                    If sf.secondaryUnit <> "" Then
                         sUnitQ = sf.secondaryUnit.Last
                     End If
 
-                    If CBool(Not sf.secondaryUnit.Contains("Hz") And (sf.secondaryUnit <> "")) Then
+                    If Not sf.secondaryUnit.Contains("Hz") And sf.secondaryUnit <> "" Then
                         If sf.altCommand.Contains("Ext. Sensor") Then
                             Dim vRange As Integer
                             vRange = CInt(Math.Ceiling(sf.primaryVal))
@@ -251,7 +251,7 @@ Public Class YokogawaWT1600
     ''' index throw. Parsing uses the invariant culture, in which the analyzer writes its numbers.
     ''' </summary>
     Private Function ParseOutput(strOutput As String) As Generic.List(Of Double)
-        Dim arrOutput() As String = strOutput.Split(CType(",", Char))
+        Dim arrOutput() As String = strOutput.Split(","c)
         Dim x As New Generic.List(Of Double)
         If nElem > 0 Then
             For i As Integer = 1 To nElem

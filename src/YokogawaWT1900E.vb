@@ -29,12 +29,12 @@ Public Class YokogawaWT1900E
             SendMessage("*RST")
             Return
         End If
-        If CBool(sf.primaryUnit <> "") Then
+        If sf.primaryUnit <> "" Then
             Dim UnitQ As String
             Dim sUnitQ As String
             UnitQ = sf.primaryUnit.Last
             sUnitQ = ""
-            If CBool(sf.secondaryUnit <> "") Then
+            If sf.secondaryUnit <> "" Then
                 sUnitQ = sf.secondaryUnit.Last
             End If
             'parse the command modifier to get the element number
@@ -42,7 +42,7 @@ Public Class YokogawaWT1900E
             ' The "Elem" inside "NumElem" is not the element key; without "Elem" this gives "1".
             eNo = GetElementNum(sf.altCommand.Replace("NumElem", ""), "Elem")
 
-            If CBool(Not sf.secondaryUnit.Contains("Hz") And (sf.secondaryUnit <> "")) Then
+            If Not sf.secondaryUnit.Contains("Hz") And sf.secondaryUnit <> "" Then
                 If sf.altCommand.Contains("Ext. Sensor") Then
                     Dim vRange As Integer
                     vRange = CInt(Math.Ceiling(sf.primaryVal))
