@@ -113,8 +113,7 @@ Public Class YokogawaWT3000E
                     ' is displayed.
                     If sf.altCommand.Contains("Ext. Sensor") Then
                         Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                        Dim y As String = sf.primaryUnit
-                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & x & y)
+                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & x & sf.primaryUnit)
                         ' Set Display Output
                         SendMessage(":NUM:ITEM1 I," & elementNum & ",TOTAL")
                     Else
@@ -127,8 +126,7 @@ Public Class YokogawaWT3000E
                 ElseIf primaryunitUnit = "A" Then
                     ' Adjust Range for Current
                     Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                    Dim y As String = sf.primaryUnit
-                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & x & y)
+                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & x & sf.primaryUnit)
                     'Set Display Output
                     SendMessage(":NUM:ITEM1 I," & elementNum & ",TOTAL")
                 End If
@@ -152,8 +150,7 @@ Public Class YokogawaWT3000E
         ' Only the first value before a comma is returned; a reply without a comma is that value.
         Dim firstComma As Integer = strOutput.IndexOf(",")
         If firstComma < 0 Then firstComma = strOutput.Length
-        Dim output As String = strOutput.Substring(0, firstComma)
-        Return output
+        Return strOutput.Substring(0, firstComma)
     End Function
 
     ''' <summary>

@@ -201,8 +201,7 @@ Public Class YokogawaWT500
         ' Only the first value is returned; a reply without a comma is that value.
         Dim firstComma As Integer = strOutput.IndexOf(",")
         If firstComma < 0 Then firstComma = strOutput.Length
-        Dim output As String = strOutput.Substring(0, firstComma)
-        Return output
+        Return strOutput.Substring(0, firstComma)
     End Function
     Private Function GetElementNum(strCommand As String, strKey As String) As String
         Dim elemStart As Integer = strCommand.IndexOf(strKey)
