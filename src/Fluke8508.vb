@@ -94,16 +94,16 @@ Public Class Fluke8508
         SendMessage(outMsg)
 
         If needsZeroCheck Then
-            Dim done = True
+            Dim keepGoing = True
             ' The first successful read ends the loop. A read that throws GpibException, such as a
             ' time-out from a meter that does not answer, stops the run with that error.
             ' A reply containing "1" means the zero failed.
-            While done
+            While keepGoing
                 Try
                     If myDevice.ReadString().Contains("1") Then
                         MessageBox.Show("Zero failed on 8508")
                     End If
-                    done = False
+                    keepGoing = False
                 Catch ex As GpibException
                     Throw
                 End Try

@@ -446,7 +446,7 @@ Public Class Form1
     ''' Handled on MouseUp. The right button removes whichever item is already selected, wherever
     ''' the click landed.
     ''' </summary>
-    Private Sub clbTP_MouseClick(sender As Object, e As MouseEventArgs) Handles clbTP.MouseUp
+    Private Sub clbTP_MouseUp(sender As Object, e As MouseEventArgs) Handles clbTP.MouseUp
         If e.Button = MouseButtons.Right Then
             'remove
             'get selected
@@ -492,7 +492,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub clbTestRecord_MouseClick(sender As Object, e As MouseEventArgs) Handles clbTestRecord.MouseUp
+    Private Sub clbTestRecord_MouseUp(sender As Object, e As MouseEventArgs) Handles clbTestRecord.MouseUp
         If e.Button = MouseButtons.Right Then
             Dim myIndex As Integer = clbTestRecord.SelectedIndex
 
@@ -521,20 +521,20 @@ Public Class Form1
             chkExcLast.Checked = myTP.execLast
             clbTP.Items.Clear()
             EditTPList.Clear()
-            For Each tp As StdFunc In myTP.listStdFunc
-                EditTPList.Add(tp)
+            For Each sf As StdFunc In myTP.listStdFunc
+                EditTPList.Add(sf)
                 Dim tpname As String = " :"
                 ' Empty units are skipped, the same test the add handlers make with unit index 0.
-                If tp.primaryUnit <> "" Then
-                    tpname = tpname + " " + tp.primaryVal.ToString + " " + tp.primaryUnit
+                If sf.primaryUnit <> "" Then
+                    tpname = tpname + " " + sf.primaryVal.ToString + " " + sf.primaryUnit
                 End If
-                If tp.secondaryUnit <> "" Then
-                    tpname = tpname + ", " + tp.secondaryVal.ToString + " " + tp.secondaryUnit
+                If sf.secondaryUnit <> "" Then
+                    tpname = tpname + ", " + sf.secondaryVal.ToString + " " + sf.secondaryUnit
                 End If
-                If tp.altCommand <> "" Then
-                    tpname = tpname + ", " + tp.altCommand
+                If sf.altCommand <> "" Then
+                    tpname = tpname + ", " + sf.altCommand
                 End If
-                clbTP.Items.Add(tp.myName + tpname)
+                clbTP.Items.Add(sf.myName + tpname)
             Next
         End If
     End Sub
@@ -1467,10 +1467,10 @@ Public Class Form1
         ' -1 the thread must hold nothing while it waits.
         threadData.myRegisteredStds.Clear()
         Dim myOutput As Integer
-        Dim testString = data.finishedSections
+        Dim finishedSections = data.finishedSections
         Dim sectionsRemaining As Integer = 0
-        For i As Integer = 0 To testString.Count - 1
-            If testString(i) = False Then
+        For i As Integer = 0 To finishedSections.Count - 1
+            If finishedSections(i) = False Then
                 sectionsRemaining += 1
                 Dim listOfStds As New List(Of String)
                 For Each tp As TestPoint In data.mySections(i).TPList
@@ -1570,19 +1570,19 @@ Public Class Form1
             ' Clearing EditTPList does not touch the test point, whose list was copied when it was
             ' added.
             EditTPList.Clear()
-            For Each tp As StdFunc In myTP.listStdFunc
-                EditTPList.Add(tp)
+            For Each sf As StdFunc In myTP.listStdFunc
+                EditTPList.Add(sf)
                 Dim tpname As String = " :"
-                If tp.primaryUnit <> "" Then
-                    tpname = tpname + " " + tp.primaryVal.ToString + " " + tp.primaryUnit
+                If sf.primaryUnit <> "" Then
+                    tpname = tpname + " " + sf.primaryVal.ToString + " " + sf.primaryUnit
                 End If
-                If tp.secondaryUnit <> "" Then
-                    tpname = tpname + ", " + tp.secondaryVal.ToString + " " + tp.secondaryUnit
+                If sf.secondaryUnit <> "" Then
+                    tpname = tpname + ", " + sf.secondaryVal.ToString + " " + sf.secondaryUnit
                 End If
-                If tp.altCommand <> "" Then
-                    tpname = tpname + ", " + tp.altCommand
+                If sf.altCommand <> "" Then
+                    tpname = tpname + ", " + sf.altCommand
                 End If
-                clbTP.Items.Add(tp.myName + tpname)
+                clbTP.Items.Add(sf.myName + tpname)
             Next
         End If
     End Sub

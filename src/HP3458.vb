@@ -20,7 +20,7 @@ Public Class HP3458
     ''' Builds one command line. For example, primaryVal 10 and altCommand "NPLC 10" give "DCV 10;
     ''' NPLC 10". With neither field set, an empty string is sent.
     ''' </summary>
-    Public Sub ExecuteSFCommand(sf As form1.StdFunc)
+    Public Sub ExecuteSFCommand(sf As Form1.StdFunc)
         Dim strCom As String
         strCom = ""
 

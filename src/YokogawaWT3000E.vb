@@ -31,10 +31,10 @@ Public Class YokogawaWT3000E
 
                 ' Only the last character of each unit is compared, so "mA" counts as "A" and "kV"
                 ' as "V". Current ranges still send the full unit text.
-                Dim primaryunitUnit As String = sf.primaryUnit.Last
-                Dim secondaryunitUnit As String = ""
+                Dim primaryUnit As String = sf.primaryUnit.Last
+                Dim secondaryUnit As String = ""
                 If sf.secondaryUnit <> "" Then
-                    secondaryunitUnit = sf.secondaryUnit.Last
+                    secondaryUnit = sf.secondaryUnit.Last
                 End If
                 Dim elementNum As String
                 ' For "Power Elem2,Hz" this gives "2". Without "Elem" it gives "1". The "Elem"
@@ -67,9 +67,9 @@ Public Class YokogawaWT3000E
                         ' Get values
                         Dim msgVoltage As Integer = 0
                         ' If neither unit ends in V, the voltage range sent is 0V.
-                        If primaryunitUnit = "V" Then
+                        If primaryUnit = "V" Then
                             msgVoltage = Math.Ceiling(sf.primaryVal)
-                        ElseIf secondaryunitUnit = "V" Then
+                        ElseIf secondaryUnit = "V" Then
                             msgVoltage = Math.Ceiling(sf.secondaryVal)
                         End If
 
@@ -77,10 +77,10 @@ Public Class YokogawaWT3000E
 
                         Dim tempCurr As Integer = 0
                         Dim currUnit As String = "A"
-                        If primaryunitUnit = "A" Then
+                        If primaryUnit = "A" Then
                             tempCurr = Math.Ceiling(sf.primaryVal)
                             currUnit = sf.primaryUnit
-                        ElseIf secondaryunitUnit = "A" Then
+                        ElseIf secondaryUnit = "A" Then
                             tempCurr = Math.Ceiling(sf.secondaryVal)
                             currUnit = sf.secondaryUnit
                         End If
@@ -108,25 +108,25 @@ Public Class YokogawaWT3000E
 
                 ' Only a primary unit ending in V or A gets a range and a display item. Any other
                 ' unit leaves only the mode set.
-                If primaryunitUnit = "V" Then
+                If primaryUnit = "V" Then
                     ' Here the primary value and unit range the external sensor input, and current
                     ' is displayed.
                     If sf.altCommand.Contains("Ext. Sensor") Then
-                        Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & x & sf.primaryUnit)
+                        Dim range As Integer = Math.Ceiling(sf.primaryVal)
+                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & range & sf.primaryUnit)
                         ' Set Display Output
                         SendMessage(":NUM:ITEM1 I," & elementNum & ",TOTAL")
                     Else
                         ' Adjust Range for Voltage
-                        Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                        SendMessage(":INP:VOLT:RANG:ELEM" & elementNum & " " & x & "V")
+                        Dim range As Integer = Math.Ceiling(sf.primaryVal)
+                        SendMessage(":INP:VOLT:RANG:ELEM" & elementNum & " " & range & "V")
                         ' Set Display Output
                         SendMessage(":NUM:ITEM1 U," & elementNum & ",TOTAL")
                     End If
-                ElseIf primaryunitUnit = "A" Then
+                ElseIf primaryUnit = "A" Then
                     ' Adjust Range for Current
-                    Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & x & sf.primaryUnit)
+                    Dim range As Integer = Math.Ceiling(sf.primaryVal)
+                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & range & sf.primaryUnit)
                     'Set Display Output
                     SendMessage(":NUM:ITEM1 I," & elementNum & ",TOTAL")
                 End If

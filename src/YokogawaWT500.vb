@@ -125,10 +125,10 @@ Public Class YokogawaWT500
 
                 If primaryUnit = "V" Then
                     If sf.altCommand.Contains("Ext. Sensor") Then
-                        Dim x As Integer = Math.Ceiling(sf.primaryVal)
+                        Dim range As Integer = Math.Ceiling(sf.primaryVal)
                         ' The primary value and unit range the external sensor input, and current
                         ' is displayed.
-                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & x & sf.primaryUnit)
+                        SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " EXT," & range & sf.primaryUnit)
                         ' Set Display Output
                         If sf.secondaryUnit.Contains("Hz") Or sf.altCommand.Contains("Hz") Then
                             SendMessage(":NUM:ITEM1 IRMS," & elementNum & ",TOTAL")
@@ -144,8 +144,8 @@ Public Class YokogawaWT500
                         End If
 
                         ' Adjust Range for Voltage
-                        Dim x As Integer = Math.Ceiling(sf.primaryVal)
-                        SendMessage(":INP:VOLT:RANG:ELEM" & elementNum & " " & x & "V")
+                        Dim range As Integer = Math.Ceiling(sf.primaryVal)
+                        SendMessage(":INP:VOLT:RANG:ELEM" & elementNum & " " & range & "V")
                     End If
                 ElseIf primaryUnit = "A" Then
                     'Set Display Output
@@ -156,9 +156,9 @@ Public Class YokogawaWT500
                     End If
 
                     ' Adjust Range for Current
-                    Dim x As Integer = Math.Ceiling(sf.primaryVal)
+                    Dim range As Integer = Math.Ceiling(sf.primaryVal)
 
-                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & x & sf.primaryUnit)
+                    SendMessage(":INP:CURR:RANG:ELEM" & elementNum & " " & range & sf.primaryUnit)
                 End If
             End If
         End If
