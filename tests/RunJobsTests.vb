@@ -61,10 +61,12 @@ Public Class RunJobsTests
                            "*Bench,,,Sec", "&TP", "False", "True",
                            "^Monitor", "0", "", "0", "", "Yokogawa WT1600*0;Yokogawa WT1900*0;Yokogawa WT500*0;Yokogawa WT3000E*0;", "1"))
                        Assert.True(PumpUntil(Function() LogHas(form, "Finished")), String.Join("|", LogLines(form)))
+                       Dim readBefore As Integer = Sent(folder, "GPIB0-6").Length
                        RunProcedure(form, WriteCpm(folder, "open.cpm",
                            "*Open,,,Sec", "&TP", "False", "True",
                            "^Monitor", "0", "", "0", "", "Yokogawa WT3000E*0;", "-1"))
-                       Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length > 0))
+                       Assert.True(PumpUntil(Function() Sent(folder, "GPIB0-6").Length > readBefore))
+                       form.tcbCalibrations.SelectedIndex = 0
                        form.tcbCalibrations.TabPages(0).Controls.OfType(Of Button).Single().PerformClick()
                        Assert.True(PumpUntil(Function() LogHas(form, "Open was cancelled")))
                        Dim values As String() = Directory.GetFiles(folder, "*.csv").SelectMany(AddressOf File.ReadAllLines).Select(Function(row) row.Substring(row.IndexOf("*0,") + 3)).ToArray()
